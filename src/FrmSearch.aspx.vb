@@ -254,6 +254,7 @@ Public Class FrmSearch
             dt.Rows.Add(dr)
         End If
         strCtrlTxt = GetCtrlVal("DDLOulName")
+        strCtrlTxt = Mid(strCtrlTxt & "", InStr(strCtrlTxt & "", ":") + 1) '值為 版本:用途別代碼，只取用途別代碼
         If If(strCtrlTxt, "") <> "" Then
             dr = dt.NewRow
             dr("FieldName") = "acvOutlayCode"
