@@ -166,7 +166,7 @@ Module Program
         Dim objVal As Object = Nothing
         Dim intType As Byte = br.ReadByte()
         Select Case intType
-            Case &HE7, &HEF, &HA7 'NVARCHAR、NCHAR、VARCHAR
+            Case &HE7 'NVARCHAR
                 Dim intMax As Integer = br.ReadUInt16()
                 br.ReadBytes(5)
                 Dim bytVal() As Byte = Nothing
@@ -184,24 +184,10 @@ Module Program
                     Dim intLen As Integer = br.ReadUInt16()
                     If intLen <> &HFFFF Then bytVal = br.ReadBytes(intLen)
                 End If
-                If bytVal IsNot Nothing Then objVal = If(intType = &HA7, Encoding.Latin1.GetString(bytVal), Encoding.Unicode.GetString(bytVal))
+                If bytVal IsNot Nothing Then objVal = Encoding.Unicode.GetString(bytVal)
             Case &H26 'INTN
                 br.ReadByte()
-                Select Case br.ReadByte()
-                    Case 1 : objVal = CInt(br.ReadByte())
-                    Case 2 : objVal = CInt(br.ReadInt16())
-                    Case 4 : objVal = br.ReadInt32()
-                    Case 8 : objVal = br.ReadInt64()
-                End Select
-            Case &H68 'BITN
-                br.ReadByte()
-                If br.ReadByte() = 1 Then objVal = br.ReadByte() <> 0
-            Case &H6D 'FLTN
-                br.ReadByte()
-                Select Case br.ReadByte()
-                    Case 4 : objVal = CDbl(br.ReadSingle())
-                    Case 8 : objVal = br.ReadDouble()
-                End Select
+                If br.ReadByte() = 4 Then objVal = br.ReadInt32()
             Case &H6A, &H6C 'DECIMALN、NUMERICN
                 br.ReadBytes(2)
                 Dim intScale As Byte = br.ReadByte()
@@ -262,11 +248,8 @@ Module Program
             If typCols(i) Is GetType(DateOnly) Then typCols(i) = GetType(Date)
             bw.Write(0) : bw.Write(CUShort(1))
             Select Case Type.GetTypeCode(typCols(i))
-                Case TypeCode.Int16 : bw.Write(New Byte() {&H26, 2})
                 Case TypeCode.Int32 : bw.Write(New Byte() {&H26, 4})
-                Case TypeCode.Int64 : bw.Write(New Byte() {&H26, 8})
                 Case TypeCode.Decimal, TypeCode.Double, TypeCode.Single : bw.Write(New Byte() {&H6D, 8})
-                Case TypeCode.Boolean : bw.Write(New Byte() {&H68, 1})
                 Case TypeCode.DateTime : bw.Write(New Byte() {&H6F, 8})
                 Case Else
                     typCols(i) = GetType(String)
@@ -290,14 +273,8 @@ Module Program
                             Dim bytVal() As Byte = Encoding.Unicode.GetBytes(rdr.GetValue(i).ToString())
                             bw.Write(CUShort(bytVal.Length)) : bw.Write(bytVal)
                         End If
-                    Case TypeCode.Int16
-                        bw.Write(CByte(If(bolNull, 0, 2))) : If Not bolNull Then bw.Write(rdr.GetInt16(i))
                     Case TypeCode.Int32
                         bw.Write(CByte(If(bolNull, 0, 4))) : If Not bolNull Then bw.Write(rdr.GetInt32(i))
-                    Case TypeCode.Int64
-                        bw.Write(CByte(If(bolNull, 0, 8))) : If Not bolNull Then bw.Write(rdr.GetInt64(i))
-                    Case TypeCode.Boolean
-                        bw.Write(CByte(If(bolNull, 0, 1))) : If Not bolNull Then bw.Write(rdr.GetBoolean(i))
                     Case TypeCode.DateTime
                         bw.Write(CByte(If(bolNull, 0, 8)))
                         If Not bolNull Then
