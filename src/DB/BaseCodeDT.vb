@@ -14,7 +14,7 @@ Namespace Global.DB.LSBAct.DAT
             Dim strSQL As String = "SELECT plnCode, plnName FROM DepPlan WHERE plnYear = @p0"
             If parDepCode & "" <> "" Then strSQL &= " AND depCode = @p1"
             If IsDate(parDate) Then strSQL &= " AND plnSDate <= @p2 AND (plnEDate IS NULL OR plnEDate >= @p2)"
-            Return DBSQLTool.GetDataTable(strSQL & " ORDER BY plnCode", {parYear, parDepCode, If(IsDate(parDate), CDate(parDate), Nothing)})
+            Return DBSQLTool.GetDataTable(strSQL & " ORDER BY plnCode", {parYear, parDepCode, If(IsDate(parDate), CObj(CDate(parDate)), Nothing)})
         End Function
 
         '計畫用途別：以呼叫端的欄位清單查詢（別名 A）；0 與 Nothing 不篩選

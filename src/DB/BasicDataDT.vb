@@ -10,7 +10,7 @@ Namespace Global.DB.BasicData.DAT
             Dim strSQL As String = "SELECT depCode, depName FROM Dep WHERE 1 = 1"
             If parDepCode & "" <> "" Then strSQL &= " AND depCode = @p0"
             If IsDate(parDate) Then strSQL &= " AND depSDate <= @p1 AND (depEDate IS NULL OR depEDate >= @p1)"
-            Return DBSQLTool.GetDataTable(strSQL & " ORDER BY depCode", {parDepCode, If(IsDate(parDate), CDate(parDate), Nothing)})
+            Return DBSQLTool.GetDataTable(strSQL & " ORDER BY depCode", {parDepCode, If(IsDate(parDate), CObj(CDate(parDate)), Nothing)})
         End Function
 
         '科目
