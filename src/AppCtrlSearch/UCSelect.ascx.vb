@@ -30,10 +30,7 @@ Namespace Global.AppCtrlSearch
         End Property
 
         '1：唯讀；2：可異動
-        Public Property UCReadFlag() As String
-            Get
-                Return If(LBSelect.Enabled, "2", "1")
-            End Get
+        Public WriteOnly Property UCReadFlag() As String
             Set(ByVal value As String)
                 Dim bolEnabled As Boolean = value <> "1"
                 LBUnSelect.Enabled = bolEnabled
