@@ -4,6 +4,6 @@
 <head><title>可核銷單位設定</title></head>
 <frameset id="MyFrame" name="MyFrame" rows="0,*">
     <frame name="topFrame" src="<%= strTopUrl %>" />
-    <frame name="btmFrame" src="<%= strBtmUrl %>" />
+    <frame name="btmFrame" src="<%: strBtmUrl %>" />
 </frameset>
 </html>

@@ -253,6 +253,14 @@ Public Class FrmSearch
             dr("Operator") = "="
             dt.Rows.Add(dr)
         End If
+        strCtrlTxt = GetCtrlVal("DDLBizName")
+        If If(strCtrlTxt, "") <> "" Then
+            dr = dt.NewRow
+            dr("FieldName") = "acvBizCode"
+            dr("FieldVal") = "'" & strCtrlTxt.Replace("'", "''") & "'"
+            dr("Operator") = "="
+            dt.Rows.Add(dr)
+        End If
         strCtrlTxt = GetCtrlVal("DDLOulName")
         strCtrlTxt = Mid(strCtrlTxt & "", InStr(strCtrlTxt & "", ":") + 1) '值為 版本:用途別代碼，只取用途別代碼
         If If(strCtrlTxt, "") <> "" Then
@@ -284,7 +292,7 @@ Public Class FrmSearch
 
     Function OpenRptInFrame(ByVal parPath As String, ByVal parFrameName As String, ByVal parPage As Page)
         Dim strScript As String = "<SCRIPT>OpenPageInFrame(); function OpenPageInFrame(){" & _
-                    "parent.frames['" & parFrameName & "'].location='" & parPath & "'; }</SCRIPT>"
+                    "parent.frames['" & parFrameName & "'].location='" & HttpUtility.JavaScriptStringEncode(parPath) & "'; }</SCRIPT>"
         Response.Write(strScript)
     End Function
     Public Function GetCtrlVal(ByVal parCtrlName As String) As String

@@ -22,6 +22,8 @@ Public Class ListTests
         Assert.Contains("<span id=""LBRecordCnt"">1</span>", strHtml)
         Assert.Equal({"115B0004"}, WordNums(strHtml))
         Assert.Contains("<td>115/07/17</td>", strHtml)
+        '業務名稱
+        Assert.Equal({"115B0003", "115B0004"}, WordNums(OpenList(objWeb, "2", "DDLWorkDepName", "D02", "DDLBizName", "B2")))
         'mod=2 不需單位：該年度全部，每頁 10 筆
         strHtml = OpenList(New WebSession, "2")
         Assert.Contains("<span id=""LBRecordCnt"">12</span>", strHtml)

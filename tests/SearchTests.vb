@@ -34,6 +34,9 @@ Public Class SearchTests
         '條件存於 Session：清單只列 D01 一月的傳票
         objWeb.GetPage(objMatch.Groups(1).Value)
         Assert.Equal({"115A0001", "115A0002"}, ListTests.WordNums(objWeb.strHtml))
+        'mod 值中的引號留在指令碼字串內
+        objWeb.GetPage("FrmSearch.aspx?mod=1'")
+        Assert.Contains("location='FrmActMainList.aspx?mod=1\u0027&DefDepCode=D01", objWeb.Post("BtnOK", "查詢", "DDLWorkDepName", "D01"))
     End Sub
 
 End Class

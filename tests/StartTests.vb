@@ -9,6 +9,8 @@ Public Class StartTests
             Assert.Contains("name=""topFrame""", strHtml)
             Assert.Contains("src=""FrmSearch.aspx?mod=" & strMod & """", strHtml)
         Next
+        'mod 值中的引號留在 src 屬性內
+        Assert.Contains("src=""FrmSearch.aspx?mod=1&quot;""", objWeb.GetPage("Default.aspx?mod=1"""))
     End Sub
 
 End Class

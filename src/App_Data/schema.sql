@@ -31,7 +31,7 @@ CREATE TABLE ActMain (acmYear INT NOT NULL, acmNo INT NOT NULL, acmWordNum VARCH
 -- 傳票明細
 CREATE TABLE ActDetail (acvYear INT NOT NULL, acvNo INT NOT NULL, acvSeq INT NOT NULL, acvAccKind VARCHAR(10) NULL, acvBgtSourceCode VARCHAR(10) NULL,
     acvBgtDepCode VARCHAR(10) NULL, acvPrePayFlag VARCHAR(1) NULL, acvMemo VARCHAR(100) NULL, acvMoney DECIMAL(14, 2) NOT NULL,
-    acvPlanCode VARCHAR(10) NULL, acvOutlayCode VARCHAR(10) NULL, acvPlanCodePN VARCHAR(10) NULL, acvOutlayCodePN VARCHAR(10) NULL,
+    acvPlanCode VARCHAR(10) NULL, acvOutlayCode VARCHAR(10) NULL, acvPlanCodePN VARCHAR(10) NULL, acvOutlayCodePN VARCHAR(10) NULL, acvBizCode VARCHAR(10) NULL,
     PRIMARY KEY (acvYear, acvNo, acvSeq), FOREIGN KEY (acvYear, acvNo) REFERENCES ActMain (acmYear, acmNo));
 -- 傳票的可核銷單位
 CREATE TABLE ActMainAssDep (acmYear INT NOT NULL, acmNo INT NOT NULL, acmAssSeq INT NOT NULL, acmAssDepCode VARCHAR(10) NOT NULL REFERENCES Dep (depCode),
