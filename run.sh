@@ -41,7 +41,7 @@ su postgres -c "psql -tAc \"SELECT 1 FROM pg_roles WHERE rolname = '$DB'\"" | gr
 su postgres -c "psql -tAc \"SELECT 1 FROM pg_database WHERE datname = '$DB'\"" | grep -q 1 ||
     su postgres -c "createdb -E UTF8 -T template0 -O $DB $DB"
 
-wait_for() { for i in $(seq 1 120); do curl -s -o /dev/null "$1" && return 0; sleep 1; done; echo "timeout: $1"; exit 1; }
+wait_for() { for i in $(seq 1 120); do curl -sf -o /dev/null "$1" && return 0; sleep 1; done; echo "timeout: $1"; exit 1; }
 
 # SQL Server 替代品，然後載入結構與範例資料
 dotnet $RUN/sqlserver/SqlServer.dll $SQL_PORT "Host=127.0.0.1;Username=$DB;Password=$DB;Database=$DB" > $RUN/sqlserver.log 2>&1 &
