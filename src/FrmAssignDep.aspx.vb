@@ -76,7 +76,6 @@ Public Class FrmAssignDep
 
     Private Sub LoadData()
 
-        Dim f As String = " Select seaFieldName, seaFieldName"
         Dim dt As DataTable = DB.AssignDep.DAT.ActMainAssDepData.GetSelectData(intDefAcmYear, intDefAcmNo, 0, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing)
 
         Dim strShowType As String = "2"

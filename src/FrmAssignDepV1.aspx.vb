@@ -18,12 +18,9 @@ Public Class FrmAssignDepV1
         strLoginUserName = Session("Login_UserName")
 
         If Not IsPostBack Then
-            Dim strSQL As String = " Select seaFieldName, seaFieldName"
-
             Dim tb As DataTable
             Dim strReadFlag As String
             Dim strSelectFieldVal As String
-            Dim strItem As String
             Dim intCount As Integer
 
             tb = DB.AssignDep.DAT.ActMainAssDepData.GetSelectData(intDefAcmYear, intDefAcmNo, 0)
@@ -39,7 +36,7 @@ Public Class FrmAssignDepV1
                     strSelectFieldVal = strSelectFieldVal & tb.DefaultView(intCount)("acmAssDepCode")
                 Next
                 .SelectFieldVal = strSelectFieldVal
-                .UCReadFlag = CInt(strReadFlag)
+                .UCReadFlag = strReadFlag
             End With
 
         End If
